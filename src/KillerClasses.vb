@@ -194,7 +194,7 @@ Public Class panelHandCursorFixed
     Private WM_SETCURSOR As Integer = &H20
     Private IDC_HAND As Integer = 32649
 
-    Declare Function LoadCursor Lib "user32.dll" Alias "LoadCursor" (ByVal hInstance As Integer, ByVal lpCursorName As Integer) As Integer
+    Declare Function LoadCursor Lib "user32.dll" Alias "LoadCursorA" (ByVal hInstance As Integer, ByVal lpCursorName As Integer) As Integer
     Declare Function SetCursor Lib "user32.dll" Alias "SetCursor" (ByVal hCursor As Integer) As Integer
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
@@ -264,6 +264,17 @@ Public Class tsrManager : Inherits Component
     End Sub
 
 #End Region
+End Class
+
+
+''' <summary>
+''' Professional renderer that draws with tsrColorTable.
+''' </summary>
+Public Class tsrRenderer : Inherits ToolStripProfessionalRenderer
+
+    Public Sub New()
+        MyBase.New(New tsrColorTable)
+    End Sub
 End Class
 
 
