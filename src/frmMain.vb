@@ -42,7 +42,6 @@ Public Class frmMain
     End Function
 
     Private Sub pnlMonitors_Paint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles pnlMonitors.Paint
-        If Monitors Is Nothing Then Return
         Using antiAlias As New UseAntiAlias(e.Graphics), clearType As New UseClearTypeGridFit(e.Graphics)
             For Each monitor In Monitors
                 Dim area As RectangleF = PreviewRectangle(monitor)
