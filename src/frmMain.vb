@@ -6,6 +6,8 @@ Public Class frmMain
     Private Monitors As List(Of GetMonitorInfo.MonitorInfo)
     Private SelectedMonitor As GetMonitorInfo.MonitorInfo
     Private DesktopColor As Color
+    ' The rectangle that holds every monitor's Bounds.
+    Private MonitorsBounds As Rectangle
     ' The list entry that the next monitor shows.
     Private NextPicture As Integer = 0
     ' Set while the resolution list is filled, so that filling it changes no mode.
@@ -15,27 +17,19 @@ Public Class frmMain
         Monitors = GetMonitorInfo.GetMonitorDetails()
         DesktopColor = GetSpecialColors.getColor("Background")
         cboInterval.SelectedIndex = 0
+        For Each monitor In Monitors
+            MonitorsBounds = If(MonitorsBounds.IsEmpty, monitor.Bounds, Rectangle.Union(MonitorsBounds, monitor.Bounds))
+        Next
         If Monitors.Count > 0 Then SelectMonitor(Monitors(0))
         lblStatus.Text = String.Format("{0} monitor(s); virtual machine: {1}", Monitors.Count, _
                                        If(VirtualMachineDetector.detectVirtualMachine(), "yes", "no"))
     End Sub
 
     ''' <summary>
-    ''' The rectangle that holds every monitor's Bounds.
-    ''' </summary>
-    Private Function MonitorsBounds() As Rectangle
-        Dim all As Rectangle = Monitors(0).Bounds
-        For Each monitor In Monitors
-            all = Rectangle.Union(all, monitor.Bounds)
-        Next
-        Return all
-    End Function
-
-    ''' <summary>
     ''' Where a monitor stands in the preview, scaled so that the desktop fits the panel.
     ''' </summary>
     Private Function PreviewRectangle(ByVal monitor As GetMonitorInfo.MonitorInfo) As RectangleF
-        Dim all As Rectangle = MonitorsBounds()
+        Dim all As Rectangle = MonitorsBounds
         Dim scale As Single = Math.Min((pnlMonitors.Width - 4) / all.Width, (pnlMonitors.Height - 4) / all.Height)
         Return New RectangleF(2 + (monitor.Bounds.X - all.X) * scale, 2 + (monitor.Bounds.Y - all.Y) * scale, _
                               monitor.Bounds.Width * scale, monitor.Bounds.Height * scale)
@@ -125,7 +119,7 @@ Public Class frmMain
             lblMessage.Text = "No pictures listed."
             Return
         End If
-        Dim all As Rectangle = MonitorsBounds()
+        Dim all As Rectangle = MonitorsBounds
         Dim file As String = Path.Combine(Path.GetTempPath(), "WallSlideshow.bmp")
         Using wallpaper As New Bitmap(all.Width, all.Height), g As Graphics = Graphics.FromImage(wallpaper)
             g.Clear(DesktopColor)
