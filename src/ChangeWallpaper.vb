@@ -15,10 +15,6 @@ Public Class ChangeWallpaper
 
     Public Shared Sub ChangeWallpaperBackgroundImage(ByVal filename As String)
 
-        ' Sets the file supplied as the system wallpaper
-        SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, filename, _
-            SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE)
-
         ' Opens the desktop settings key
         Dim regkey As RegistryKey
         ' Opened writable, as the second argument True allows, because the style values are
@@ -30,6 +26,11 @@ Public Class ChangeWallpaper
         ' WallpaperStyle "1" together with TileWallpaper "1" selects tiling; both are stored as
         ' strings.
         regkey.SetValue("TileWallpaper", "1")
+        regkey.Close()
+
+        ' Sets the file supplied as the system wallpaper
+        SystemParametersInfo(SPI_SETDESKWALLPAPER, 0, filename, _
+            SPIF_UPDATEINIFILE Or SPIF_SENDWININICHANGE)
 
     End Sub
 

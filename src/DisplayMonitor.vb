@@ -81,7 +81,7 @@ Public Class DisplayMonitor
     ''' <param name="DisplayTag">Display to which apply the modification (default \\.\DISPLAY1)</param>
     Public Sub ChangeResolution(ByVal Width As Integer, ByVal Height As Integer, Optional ByVal DisplayTag As String = "\\.\DISPLAY1")
         Dim DisplayMo As New DisplayMonitor
-        Dim test As New DevMode
+        Dim test As DevMode = DisplayMo.DevMode
         Dim DisplayDev As New DisplayDevice
         DisplayMo.GetDisplayDevices(DisplayDev, DisplayTag)
         ' A device whose StateFlag is exactly 1 is left unchanged.
@@ -95,7 +95,7 @@ Public Class DisplayMonitor
     End Sub
     Public Function GetDevMode(ByVal DisplayTag As String) As DevMode
         Dim DisplayMo As New DisplayMonitor
-        Dim test As New DevMode
+        Dim test As DevMode = DisplayMo.DevMode
         Dim DisplayDev As New DisplayDevice
         DisplayMo.GetDisplayDevices(DisplayDev, DisplayTag)
         If DisplayDev.StateFlag <> 1 Then
@@ -107,7 +107,7 @@ Public Class DisplayMonitor
     Public Function GetAllAvailableResolutions(Optional ByVal DisplayTag As String = "\\.\DISPLAY1") As List(Of DevMode)
         Dim AvailableModes As New List(Of DevMode)
         Dim DisplayMo As New DisplayMonitor
-        Dim test As New DevMode
+        Dim test As DevMode = DisplayMo.DevMode
         Dim DisplayDev As New DisplayDevice
         DisplayMo.GetDisplayDevices(DisplayDev, DisplayTag)
         If DisplayDev.StateFlag <> 1 Then

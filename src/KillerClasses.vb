@@ -83,6 +83,7 @@ Public Class GetMonitorInfo
                                             Exit For
                                         End If
                                     Next
+                                    monitorSubKey.Close()
 
                                     If EDID IsNot Nothing Then
                                         ' EDID holds four 18-byte descriptor blocks at offsets
@@ -122,10 +123,13 @@ Public Class GetMonitorInfo
                                     End If
                                 End If
                             End If
+                            monitorSerialKey.Close()
                         End If
                     Next
+                    displayChildKey.Close()
                 End If
             Next
+            displayClass.Close()
         Else
             ' if the OpenSubKey() function failed, fill in dummy monitors
             For i As Integer = 0 To Screen.AllScreens.Count() - 1
@@ -160,6 +164,8 @@ Public Class GetSpecialColors
             Return Color.FromArgb(returnValue(0), returnValue(1), returnValue(2))
         Catch ex As Exception
             Return Color.White
+        Finally
+            If Key IsNot Nothing Then Key.Close()
         End Try
     End Function
 End Class

@@ -4,7 +4,9 @@
  * The displays come from the text file that USER32_DISPLAYS names, one line a display:
  *   device name;StateFlags;x,y;width x height in force;modes, each WIDTHxHEIGHTxBITS@HERTZ
  * and a line "wallpaper;file" for the desktop's wallpaper. The file is written back when a mode
- * is stored (CDS_UPDATEREGISTRY) or the wallpaper is set. */
+ * is stored (CDS_UPDATEREGISTRY) or the wallpaper is set. As in Windows, a DEVMODEA whose dmSize
+ * doesn't reach the display fields is refused. */
+#include <stddef.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
@@ -114,6 +116,8 @@ static Display *find(const char *name) {
     return NULL;
 }
 
+#define DEVMODE_TOO_SMALL(dm) ((dm)->dmSize < offsetof(DEVMODEA, dmICMMethod))
+
 /* The first listed mode of this size, or NULL when the display doesn't list it. */
 static Mode *find_mode(Display *d, unsigned width, unsigned height) {
     int i;
@@ -139,7 +143,7 @@ int EnumDisplayDevicesA(const char *device, unsigned index, DISPLAY_DEVICEA *dd,
 int EnumDisplaySettingsA(const char *name, unsigned index, DEVMODEA *dm) {
     Display *d = find(name);
     Mode *m;
-    if (!d) return 0;
+    if (!d || DEVMODE_TOO_SMALL(dm)) return 0;
     if (index == ENUM_CURRENT_SETTINGS) {
         m = find_mode(d, d->width, d->height);
         dm->dmPositionX = d->x;
@@ -168,6 +172,7 @@ int ChangeDisplaySettingsExA(const char *name, DEVMODEA *dm, void *hwnd, unsigne
     (void)hwnd;
     (void)param;
     if (!d || !dm) return DISP_CHANGE_BADPARAM;
+    if (DEVMODE_TOO_SMALL(dm)) return DISP_CHANGE_BADMODE;
     if (!find_mode(d, dm->dmPelsWidth, dm->dmPelsHeight)) return DISP_CHANGE_BADMODE;
     d->width = dm->dmPelsWidth;
     d->height = dm->dmPelsHeight;
