@@ -68,18 +68,18 @@ Public Class GetMonitorInfo
                                     ' text, and one starting 00 00 00 FC carries the monitor name.
                                     ' The match relies on Encoding.Default turning bytes FF and FC
                                     ' into U+00FF and U+00FC, as Windows-1252 does.
-                                    Dim matchTextModel As String = ChrW(0) & ChrW(0) & ChrW(0) & ChrW(&HFF)
-                                    Dim matchTextDeviceId As String = ChrW(0) & ChrW(0) & ChrW(0) & ChrW(&HFC)
-                                    Dim monitorNames As String() = monitorSubKey.GetValueNames()
+                                    Dim matchTextSerialNumber As String = ChrW(0) & ChrW(0) & ChrW(0) & ChrW(&HFF)
+                                    Dim matchTextModel As String = ChrW(0) & ChrW(0) & ChrW(0) & ChrW(&HFC)
+                                    Dim valueNames As String() = monitorSubKey.GetValueNames()
 
                                     Dim EDID As Byte() = Nothing
 
-                                    For Each monitorName In monitorNames
+                                    For Each valueName In valueNames
                                         ' Only the first value whose name ends in "EDID" is read.
                                         ' A value that is not a byte array leaves EDID as Nothing,
                                         ' and serial and model stay empty.
-                                        If monitorName = "EDID" Or monitorName.EndsWith("EDID") Then
-                                            EDID = TryCast(monitorSubKey.GetValue(monitorName), Byte())
+                                        If valueName = "EDID" Or valueName.EndsWith("EDID") Then
+                                            EDID = TryCast(monitorSubKey.GetValue(valueName), Byte())
                                             Exit For
                                         End If
                                     Next
@@ -92,7 +92,7 @@ Public Class GetMonitorInfo
                                         ' long or GetString throws.
                                         Dim edidParts = New String() {Encoding.Default.GetString(EDID, &H36, 18), Encoding.Default.GetString(EDID, &H48, 18), Encoding.Default.GetString(EDID, &H5A, 18), Encoding.Default.GetString(EDID, &H6C, 18)}
                                         For Each edidPart In edidParts
-                                            If edidPart.Contains(matchTextModel) Then
+                                            If edidPart.Contains(matchTextSerialNumber) Then
                                                 ' Substring(4) drops the four header bytes. Removing
                                                 ' nulls and trimming strips the padding and trailing
                                                 ' line feed, so a name "DELL U2412M" padded to 13
@@ -101,12 +101,12 @@ Public Class GetMonitorInfo
                                                 ' tag goes into model.
                                                 serialNumber = edidPart.Substring(4).Replace(ControlChars.NullChar, "").Trim()
                                             End If
-                                            If edidPart.Contains(matchTextDeviceId) Then
+                                            If edidPart.Contains(matchTextModel) Then
                                                 model = edidPart.Substring(4).Replace(ControlChars.NullChar, "").Trim()
                                             End If
                                         Next
                                     End If
-                                    If Not String.IsNullOrEmpty(monitorSerialKeyname & matchTextModel & model & displayChildKeyName) Then
+                                    If Not String.IsNullOrEmpty(monitorSerialKeyname & matchTextSerialNumber & model & displayChildKeyName) Then
                                         Dim DisplayMon As New DisplayMonitor
                                         ' The nth registry entry that passes the checks is paired
                                         ' with Screen.AllScreens(n), so each entry is matched to a
