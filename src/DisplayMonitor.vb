@@ -29,8 +29,6 @@ Public Class DisplayMonitor
     End Sub
 
     Public Sub DisplayChange(ByVal devmode As DevMode, ByVal NameDevice As String)
-        Dim tempDisplayName As String = ""
-
         ' Updates the graphics mode for the NAME.
         Dim iRet As ReturnCodes
 
@@ -80,38 +78,35 @@ Public Class DisplayMonitor
     ''' <param name="Height">Monitor dot per height</param>
     ''' <param name="DisplayTag">Display to which apply the modification (default \\.\DISPLAY1)</param>
     Public Sub ChangeResolution(ByVal Width As Integer, ByVal Height As Integer, Optional ByVal DisplayTag As String = "\\.\DISPLAY1")
-        Dim DisplayMo As New DisplayMonitor
-        Dim test As DevMode = DisplayMo.DevMode
+        Dim test As DevMode = Me.DevMode
         Dim DisplayDev As New DisplayDevice
-        DisplayMo.GetDisplayDevices(DisplayDev, DisplayTag)
+        GetDisplayDevices(DisplayDev, DisplayTag)
         ' A device whose StateFlag is exactly 1 is left unchanged.
         If DisplayDev.StateFlag <> 1 Then
-            DisplayMo.GetDisplaySetting(test, DisplayDev.DeviceName)
+            GetDisplaySetting(test, DisplayDev.DeviceName)
             ' Only width and height change; the other fields keep the mode read above.
             test.dmPelsWidth = Width
             test.dmPelsHeight = Height
-            DisplayMo.DisplayChange(test, DisplayDev.DeviceName)
+            DisplayChange(test, DisplayDev.DeviceName)
         End If
     End Sub
     Public Function GetDevMode(ByVal DisplayTag As String) As DevMode
-        Dim DisplayMo As New DisplayMonitor
-        Dim test As DevMode = DisplayMo.DevMode
+        Dim test As DevMode = Me.DevMode
         Dim DisplayDev As New DisplayDevice
-        DisplayMo.GetDisplayDevices(DisplayDev, DisplayTag)
+        GetDisplayDevices(DisplayDev, DisplayTag)
         If DisplayDev.StateFlag <> 1 Then
-            DisplayMo.GetDisplaySetting(test, DisplayDev.DeviceName)
+            GetDisplaySetting(test, DisplayDev.DeviceName)
         End If
         ' When StateFlag is 1 this holds only default values.
         Return test
     End Function
     Public Function GetAllAvailableResolutions(Optional ByVal DisplayTag As String = "\\.\DISPLAY1") As List(Of DevMode)
         Dim AvailableModes As New List(Of DevMode)
-        Dim DisplayMo As New DisplayMonitor
-        Dim test As DevMode = DisplayMo.DevMode
+        Dim test As DevMode = Me.DevMode
         Dim DisplayDev As New DisplayDevice
-        DisplayMo.GetDisplayDevices(DisplayDev, DisplayTag)
+        GetDisplayDevices(DisplayDev, DisplayTag)
         If DisplayDev.StateFlag <> 1 Then
-            DisplayMo.GetDisplaySetting(test, DisplayDev.DeviceName)
+            GetDisplaySetting(test, DisplayDev.DeviceName)
             Dim i As Integer = 0
             ' Mode indexes start at 0 and are read until the call returns 0.
             While NativeMethods.EnumDisplaySettings(DisplayDev.DeviceName, i, test) <> 0
