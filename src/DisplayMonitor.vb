@@ -78,39 +78,39 @@ Public Class DisplayMonitor
     ''' <param name="Height">Monitor dot per height</param>
     ''' <param name="DisplayTag">Display to which apply the modification (default \\.\DISPLAY1)</param>
     Public Sub ChangeResolution(ByVal Width As Integer, ByVal Height As Integer, Optional ByVal DisplayTag As String = "\\.\DISPLAY1")
-        Dim test As DevMode = Me.DevMode
+        Dim mode As DevMode = Me.DevMode
         Dim DisplayDev As New DisplayDevice
         GetDisplayDevices(DisplayDev, DisplayTag)
         ' A device whose StateFlag is exactly 1 is left unchanged.
         If DisplayDev.StateFlag <> 1 Then
-            GetDisplaySetting(test, DisplayDev.DeviceName)
+            GetDisplaySetting(mode, DisplayDev.DeviceName)
             ' Only width and height change; the other fields keep the mode read above.
-            test.dmPelsWidth = Width
-            test.dmPelsHeight = Height
-            DisplayChange(test, DisplayDev.DeviceName)
+            mode.dmPelsWidth = Width
+            mode.dmPelsHeight = Height
+            DisplayChange(mode, DisplayDev.DeviceName)
         End If
     End Sub
     Public Function GetDevMode(ByVal DisplayTag As String) As DevMode
-        Dim test As DevMode = Me.DevMode
+        Dim mode As DevMode = Me.DevMode
         Dim DisplayDev As New DisplayDevice
         GetDisplayDevices(DisplayDev, DisplayTag)
         If DisplayDev.StateFlag <> 1 Then
-            GetDisplaySetting(test, DisplayDev.DeviceName)
+            GetDisplaySetting(mode, DisplayDev.DeviceName)
         End If
         ' When StateFlag is 1 this holds only default values.
-        Return test
+        Return mode
     End Function
     Public Function GetAllAvailableResolutions(Optional ByVal DisplayTag As String = "\\.\DISPLAY1") As List(Of DevMode)
         Dim AvailableModes As New List(Of DevMode)
-        Dim test As DevMode = Me.DevMode
+        Dim mode As DevMode = Me.DevMode
         Dim DisplayDev As New DisplayDevice
         GetDisplayDevices(DisplayDev, DisplayTag)
         If DisplayDev.StateFlag <> 1 Then
-            GetDisplaySetting(test, DisplayDev.DeviceName)
+            GetDisplaySetting(mode, DisplayDev.DeviceName)
             Dim i As Integer = 0
             ' Mode indexes start at 0 and are read until the call returns 0.
-            While NativeMethods.EnumDisplaySettings(DisplayDev.DeviceName, i, test) <> 0
-                AvailableModes.Add(test)
+            While NativeMethods.EnumDisplaySettings(DisplayDev.DeviceName, i, mode) <> 0
+                AvailableModes.Add(mode)
                 i = i + 1
             End While
 
